@@ -154,9 +154,9 @@ Public Class Form1
     ' With AllDialogs the user may be asked to confirm; cancelling that dialog throws
     ' OperationCanceledException.
     If My.Computer.FileSystem.FileExists(Me.txtHTMLFilePath.Text) Then
-      My.Computer.FileSystem.DeleteFile(Me.txtHTMLFilePath.Text, _
-                                        FileIO.UIOption.AllDialogs, _
-                                        FileIO.RecycleOption.SendToRecycleBin)
+      FileIO.FileSystem.DeleteFile(Me.txtHTMLFilePath.Text, _
+                                   FileIO.UIOption.AllDialogs, _
+                                   FileIO.RecycleOption.SendToRecycleBin)
     End If
     
     ' Only its DirectoryName is used, as the base for relative links.
@@ -167,8 +167,12 @@ Public Class Form1
     'generate code for html file
     My.Computer.FileSystem.WriteAllText(Me.txtHTMLFilePath.Text, BuildHTMLFileContent(Me.nudColumns.Value, fiHTM.DirectoryName).ToString, True)
 
-    'open the html file
-    System.Diagnostics.Process.Start(Me.txtHTMLFilePath.Text)
+    'open the html file (on Unix through xdg-open, given the real path of the written page)
+    If Environment.OSVersion.Platform = PlatformID.Unix Then
+      System.Diagnostics.Process.Start("xdg-open", """" & fiHTM.FullName & """")
+    Else
+      System.Diagnostics.Process.Start(Me.txtHTMLFilePath.Text)
+    End If
   End Sub
 
   ''' <summary>
@@ -269,8 +273,8 @@ Public Class Form1
     ' 1. A fully qualified drive path, such as "C:\Files\".
     ' 2. A UNC server path such as "\\myserver\files\".
 
-    Dim sources As String() = absPath.Split("\")
-    Dim targets As String() = relTo.Split("\")
+    Dim sources As String() = absPath.Split("\"c, "/"c)
+    Dim targets As String() = relTo.Split("\"c, "/"c)
 
     ' You have the option of comparing the drive letter or server portion
     ' case insensitively, here.

@@ -81,7 +81,8 @@ Public Class clsDwgThumbnail
             End If
             ' The upper bound is inclusive, so this holds lngLen + 1 bytes.
             ReDim block(irLOC.lngLen)
-            fhBIN.bfOffBits = irLOC.lngLen - ihHeader.biSizeImage + 1
+            ' The pixels follow the 14-byte file header, the info header and the palette.
+            fhBIN.bfOffBits = irLOC.lngLen - ihHeader.biSizeImage + 14
             ' Written little-endian this gives the bytes "BM" that mark a bitmap file.
             fhBIN.bfType = &H4D42S
             Seek(intF, irLOC.lngStart + 1)
@@ -148,7 +149,7 @@ Public Class clsDwgThumbnail
                 Exit Try
             End If
             ReDim block(irLOC.lngLen)
-            fhBIN.bfOffBits = irLOC.lngLen - ihHeader.biSizeImage + 1
+            fhBIN.bfOffBits = irLOC.lngLen - ihHeader.biSizeImage + 14
             fhBIN.bfType = &H4D42S
             Seek(intF, irLOC.lngStart + 1)
             FileGet(intF, block)
