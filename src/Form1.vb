@@ -152,20 +152,26 @@ Public Class Form1
     Me.lvwDrawings.Sort()
 
     ' With AllDialogs the user may be asked to confirm; cancelling that dialog throws
-    ' OperationCanceledException.
+    ' OperationCanceledException, and the page is left as it is.
     If My.Computer.FileSystem.FileExists(Me.txtHTMLFilePath.Text) Then
-      FileIO.FileSystem.DeleteFile(Me.txtHTMLFilePath.Text, _
-                                   FileIO.UIOption.AllDialogs, _
-                                   FileIO.RecycleOption.SendToRecycleBin)
+      Try
+        FileIO.FileSystem.DeleteFile(Me.txtHTMLFilePath.Text, _
+                                     FileIO.UIOption.AllDialogs, _
+                                     FileIO.RecycleOption.SendToRecycleBin)
+      Catch exCancel As OperationCanceledException
+        Exit Sub
+      End Try
     End If
     
-    ' Only its DirectoryName is used, as the base for relative links.
+    ' Its DirectoryName is the base for relative links.
     Dim fiHTM As IO.FileInfo = My.Computer.FileSystem.GetFileInfo(Me.txtHTMLFilePath.Text)
     'create file
     My.Computer.FileSystem.WriteAllText(Me.txtHTMLFilePath.Text, String.Empty, False)
     
-    'generate code for html file
+    'generate code for html file; the form takes no clicks meanwhile, as the list must stay as it is
+    Me.Enabled = False
     My.Computer.FileSystem.WriteAllText(Me.txtHTMLFilePath.Text, BuildHTMLFileContent(Me.nudColumns.Value, fiHTM.DirectoryName).ToString, True)
+    Me.Enabled = True
 
     'open the html file (on Unix through xdg-open, given the real path of the written page)
     If Environment.OSVersion.Platform = PlatformID.Unix Then
@@ -193,16 +199,26 @@ Public Class Form1
     sbHTML.Append("<tbody>" & vbCrLf)
 
     Dim iCount As Integer = 1
+    ' Each image name given so far, with the drawing it was given to.
+    Dim dicImageNames As New Dictionary(Of String, String)
 
     For i As Integer = 0 To Me.lvwDrawings.Items.Count - 1
       ' The image name is the lowercased drawing name with "dwg" replaced, so "Door.DWG" becomes
-      ' "door.png" in sImagesFolder.
-      Dim sImagePath As String = Me.sImagesFolder & Me.lvwDrawings.Items(i).Text.ToLower.Replace("dwg", "png")
+      ' "door.png" in sImagesFolder. A name given to another drawing gets the list index added, so
+      ' a second "Door.DWG" at index 3 gets "door_3.png".
+      Dim sImageName As String = Me.lvwDrawings.Items(i).Text.ToLower.Replace("dwg", "png")
+      Do While dicImageNames.ContainsKey(sImageName) AndAlso dicImageNames(sImageName) <> Me.lvwDrawings.Items(i).Tag
+        sImageName = IO.Path.GetFileNameWithoutExtension(sImageName) & "_" & i & ".png"
+      Loop
+      dicImageNames(sImageName) = Me.lvwDrawings.Items(i).Tag
+      Dim sImagePath As String = Me.sImagesFolder & sImageName
       clsDwgThumbnail.DwgPreviewAsFile(Me.lvwDrawings.Items(i).Tag, sImagePath)
 
-      Dim sRelativeImagePath = GetRelativePath(HTMLPath, sImagePath)
+      ' Relative paths are only worked out for relative links, as absolute ones may lie on another
+      ' drive, where GetRelativePath throws.
+      Dim sRelativeImagePath = If(Me.CheckBox1.Checked, GetRelativePath(HTMLPath, sImagePath), Nothing)
 
-      Dim sRelativeDrawingPath = GetRelativePath(HTMLPath, Me.lvwDrawings.Items(i).Tag)
+      Dim sRelativeDrawingPath = If(Me.CheckBox1.Checked, GetRelativePath(HTMLPath, Me.lvwDrawings.Items(i).Tag), Nothing)
 
       ' iCount runs from 1 to columns and back to 1. A row opens when it is 1 and closes when it
       ' equals columns, so with 3 columns rows close after items 3, 6 and 9.

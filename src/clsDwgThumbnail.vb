@@ -99,10 +99,16 @@ Public Class clsDwgThumbnail
             bwWriter.Write(fhBIN.bfReserved2)
             bwWriter.Write(fhBIN.bfOffBits)
             bwWriter.Write(block)
-            dwgThumb = Image.FromStream(msThumb)
+            ' The decoder reads from the stream's position, which is at the end after writing. The
+            ' image is copied, as one read from a stream needs that stream open while it is used.
+            msThumb.Position = 0
+            Using imgStream As Image = Image.FromStream(msThumb)
+                dwgThumb = New Bitmap(imgStream)
+            End Using
             bwWriter.Close()
             msThumb.Close()
         Catch cExcept As Exception
+            FileClose(intF)
             MsgBox(cExcept.ToString)
         End Try
         DwgPreviewAsImage = dwgThumb
@@ -168,6 +174,7 @@ Public Class clsDwgThumbnail
             FileClose(intF)
             DwgPreviewAsFile = bytVersion
         Catch cExcept As Exception
+            FileClose(intF)
             MsgBox(cExcept.ToString)
         End Try
     End Function

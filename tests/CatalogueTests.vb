@@ -6,31 +6,51 @@ Public Class CatalogueTests
   Public Sub GenerateWritesPreviewsAndPageAndReplacesIt()
     Dim sRoot As String = NewFolder()
     Dim sPreviews As String = Directory.CreateDirectory(sRoot & "/cat/png").FullName
-    Directory.CreateDirectory(sRoot & "/drawings")
+    Directory.CreateDirectory(sRoot & "/drawings/old")
     MakeDrawing(sRoot & "/drawings/Door.DWG")
+    MakeDrawing(sRoot & "/drawings/old/Door.DWG")
     MakeDrawing(sRoot & "/drawings/window.dwg")
     MakeDrawing(sRoot & "/drawings/empty.dwg", False)
     Using frmMain As Form1 = ShowForm1()
-      For Each sName As String In New String() {"Door.DWG", "window.dwg", "empty.dwg"}
-        frmMain.lvwDrawings.Items.Add(New ListViewItem(sName) With {.Tag = sRoot & "/drawings/" & sName})
+      For Each sName As String In New String() {"Door.DWG", "window.dwg", "empty.dwg", "old/Door.DWG"}
+        frmMain.lvwDrawings.Items.Add(New ListViewItem(Path.GetFileName(sName)) With {.Tag = sRoot & "/drawings/" & sName})
       Next
       frmMain.txtImagesFolder.Text = sPreviews
       frmMain.txtHTMLFilePath.Text = sRoot & "/cat/page.htm"
-      frmMain.nudColumns.Value = 2
+      frmMain.nudColumns.Value = 3
       frmMain.btnGenerate.PerformClick()
 
       Dim sHTML As String = File.ReadAllText(sRoot & "/cat/page.htm")
       Assert.Equal("Done!", frmMain.lblProgress.Text)
-      Assert.Equal(3, Regex.Matches(sHTML, "<td align=center valign=top>\r\n").Count)
+      Assert.Equal(4, Regex.Matches(sHTML, "<td align=center valign=top>\r\n").Count)
       Assert.Equal(2, Regex.Matches(sHTML, "<tr>\r\n<td align=center valign=top>\r\n").Count)
       Assert.Contains("<a href=""..\drawings\Door.DWG""><img border=0 src=""png\door.png"">", sHTML)
-      Assert.True(File.Exists(sPreviews & "/door.png") AndAlso File.Exists(sPreviews & "/window.png"))
+      ' The second Door.DWG gets a preview of its own.
+      Assert.Contains("<a href=""..\drawings\old\Door.DWG""><img border=0 src=""png\door_3.png"">", sHTML)
+      Assert.True(File.Exists(sPreviews & "/door.png") AndAlso File.Exists(sPreviews & "/door_3.png") AndAlso File.Exists(sPreviews & "/window.png"))
       Assert.False(File.Exists(sPreviews & "/empty.png"))
 
+      ' Absolute links with a previews folder that shares no base with the page, and Clear pressed
+      ' while the page is built.
       frmMain.CheckBox1.Checked = False
-      frmMain.btnGenerate.PerformClick()
+      Environment.CurrentDirectory = sRoot
+      frmMain.txtImagesFolder.Text = "cat\png"
+      Dim bPressed As Boolean = False
+      Using tmrClear As New Timer With {.Interval = 1}
+        AddHandler tmrClear.Tick, Sub()
+                                    tmrClear.Stop()
+                                    bPressed = True
+                                    frmMain.btnClear.PerformClick()
+                                  End Sub
+        tmrClear.Start()
+        Threading.Thread.Sleep(10)
+        frmMain.btnGenerate.PerformClick()
+      End Using
       sHTML = File.ReadAllText(sRoot & "/cat/page.htm")
-      Assert.Contains("<a href=""file:\\" & sRoot & "/drawings/Door.DWG""><img border=0 src=""file:\\" & sPreviews & "\door.png"">", sHTML)
+      Assert.True(bPressed)
+      Assert.Equal(4, frmMain.lvwDrawings.Items.Count)
+      Assert.Equal(4, Regex.Matches(sHTML, "<td align=center valign=top>\r\n").Count)
+      Assert.Contains("<a href=""file:\\" & sRoot & "/drawings/Door.DWG""><img border=0 src=""file:\\cat\png\door.png"">", sHTML)
       Assert.DoesNotContain("..\drawings", sHTML)
     End Using
   End Sub
