@@ -5,9 +5,9 @@ Public Class Form1
   Private sImagesFolder As String
 
   Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-    Me.Text = My.Application.Info.Title & "  " & String.Format("v. {0}", My.Application.Info.Version.ToString)
+    Me.Text = My.Application.Info.Title & "  " & String.Format("v. {0}", My.Application.Info.Version)
     Me.txtImagesFolder.Text = My.Computer.FileSystem.SpecialDirectories.MyPictures & "\block library"
-    Me.txtHTMLFilePath.Text = My.Computer.FileSystem.SpecialDirectories.Desktop.ToString & "\untitled.htm"
+    Me.txtHTMLFilePath.Text = My.Computer.FileSystem.SpecialDirectories.Desktop & "\untitled.htm"
     
     Dim sData As String = Nothing
     ' key.txt is read from the program folder; its decrypted text must equal "fullversion"
@@ -54,8 +54,7 @@ Public Class Form1
         Dim sFiles() As String = .FileNames
         Dim iLoop As Integer = 0
         Do While iLoop < sFiles.Length
-          Dim sFile As String = sFiles(iLoop)
-          Dim fiDrawing As IO.FileInfo = My.Computer.FileSystem.GetFileInfo(sFile.ToString)
+          Dim fiDrawing As IO.FileInfo = My.Computer.FileSystem.GetFileInfo(sFiles(iLoop))
           Dim lviDrawing As New Windows.Forms.ListViewItem
           lviDrawing.Text = fiDrawing.Name
           lviDrawing.Tag = fiDrawing.FullName
@@ -76,7 +75,7 @@ Public Class Form1
         ' Searches all subfolders of the chosen folder.
         Dim filenames As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(.SelectedPath, FileIO.SearchOption.SearchAllSubDirectories, "*.dwg")
         For i As Integer = 0 To filenames.Count - 1
-          Dim drawing As IO.FileInfo = My.Computer.FileSystem.GetFileInfo(filenames(i).ToString)
+          Dim drawing As IO.FileInfo = My.Computer.FileSystem.GetFileInfo(filenames(i))
           Dim lviDrawing As New Windows.Forms.ListViewItem
           lviDrawing.Text = drawing.Name
           lviDrawing.Tag = drawing.FullName
@@ -170,7 +169,7 @@ Public Class Form1
     
     'generate code for html file; the form takes no clicks meanwhile, as the list must stay as it is
     Me.Enabled = False
-    My.Computer.FileSystem.WriteAllText(Me.txtHTMLFilePath.Text, BuildHTMLFileContent(Me.nudColumns.Value, fiHTM.DirectoryName).ToString, True)
+    My.Computer.FileSystem.WriteAllText(Me.txtHTMLFilePath.Text, BuildHTMLFileContent(Me.nudColumns.Value, fiHTM.DirectoryName), True)
     Me.Enabled = True
 
     'open the html file (on Unix through xdg-open, given the real path of the written page)
