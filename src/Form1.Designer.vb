@@ -43,7 +43,7 @@ Partial Class Form1
     Me.lblProgress = New System.Windows.Forms.Label
     Me.nudColumns = New System.Windows.Forms.NumericUpDown
     Me.Label1 = New System.Windows.Forms.Label
-    Me.CheckBox1 = New System.Windows.Forms.CheckBox
+    Me.chkRelativePaths = New System.Windows.Forms.CheckBox
     Me.GroupBox1.SuspendLayout()
     Me.GroupBox2.SuspendLayout()
     Me.GroupBox3.SuspendLayout()
@@ -155,7 +155,7 @@ Partial Class Form1
     '
     Me.GroupBox3.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                 Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.GroupBox3.Controls.Add(Me.CheckBox1)
+    Me.GroupBox3.Controls.Add(Me.chkRelativePaths)
     Me.GroupBox3.Controls.Add(Me.Label1)
     Me.GroupBox3.Controls.Add(Me.nudColumns)
     Me.GroupBox3.Controls.Add(Me.btnBrowseHTMLPath)
@@ -246,17 +246,17 @@ Partial Class Form1
     Me.Label1.TabIndex = 5
     Me.Label1.Text = "Columns"
     '
-    'CheckBox1
+    'chkRelativePaths
     '
-    Me.CheckBox1.AutoSize = True
-    Me.CheckBox1.Checked = True
-    Me.CheckBox1.CheckState = System.Windows.Forms.CheckState.Checked
-    Me.CheckBox1.Location = New System.Drawing.Point(9, 22)
-    Me.CheckBox1.Name = "CheckBox1"
-    Me.CheckBox1.Size = New System.Drawing.Size(111, 17)
-    Me.CheckBox1.TabIndex = 6
-    Me.CheckBox1.Text = "Use relative paths"
-    Me.CheckBox1.UseVisualStyleBackColor = True
+    Me.chkRelativePaths.AutoSize = True
+    Me.chkRelativePaths.Checked = True
+    Me.chkRelativePaths.CheckState = System.Windows.Forms.CheckState.Checked
+    Me.chkRelativePaths.Location = New System.Drawing.Point(9, 22)
+    Me.chkRelativePaths.Name = "chkRelativePaths"
+    Me.chkRelativePaths.Size = New System.Drawing.Size(111, 17)
+    Me.chkRelativePaths.TabIndex = 6
+    Me.chkRelativePaths.Text = "Use relative paths"
+    Me.chkRelativePaths.UseVisualStyleBackColor = True
     '
     'Form1
     '
@@ -304,7 +304,7 @@ Partial Class Form1
   Friend WithEvents lblProgress As System.Windows.Forms.Label
   Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
   Friend WithEvents nudColumns As System.Windows.Forms.NumericUpDown
-  Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
+  Friend WithEvents chkRelativePaths As System.Windows.Forms.CheckBox
   Friend WithEvents Label1 As System.Windows.Forms.Label
 
 End Class

@@ -215,9 +215,9 @@ Public Class Form1
 
       ' Relative paths are only worked out for relative links, as absolute ones may lie on another
       ' drive, where GetRelativePath throws.
-      Dim sRelativeImagePath = If(Me.CheckBox1.Checked, GetRelativePath(HTMLPath, sImagePath), Nothing)
+      Dim sRelativeImagePath = If(Me.chkRelativePaths.Checked, GetRelativePath(HTMLPath, sImagePath), Nothing)
 
-      Dim sRelativeDrawingPath = If(Me.CheckBox1.Checked, GetRelativePath(HTMLPath, Me.lvwDrawings.Items(i).Tag), Nothing)
+      Dim sRelativeDrawingPath = If(Me.chkRelativePaths.Checked, GetRelativePath(HTMLPath, Me.lvwDrawings.Items(i).Tag), Nothing)
 
       ' iCount runs from 1 to columns and back to 1. A row opens when it is 1 and closes when it
       ' equals columns, so with 3 columns rows close after items 3, 6 and 9.
@@ -226,7 +226,7 @@ Public Class Form1
       sbHTML.Append("<table border=0 cellpadding=3 cellspacing=0>" & vbCrLf)
       ' Checked means links relative to the HTML folder; unchecked means absolute file:\\ links
       ' built from the full path in Tag.
-      If Me.CheckBox1.Checked Then
+      If Me.chkRelativePaths.Checked Then
         sbHTML.Append("<tr>" & vbCrLf)
         sbHTML.Append("<td align=center valign=top colspan=2><a href=""" & sRelativeDrawingPath & """><img border=0 src=""" & sRelativeImagePath & """></td>" & vbCrLf)
         sbHTML.Append("</tr>" & vbCrLf)

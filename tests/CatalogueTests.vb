@@ -32,7 +32,7 @@ Public Class CatalogueTests
 
       ' Absolute links with a previews folder that shares no base with the page, and Clear pressed
       ' while the page is built.
-      frmMain.CheckBox1.Checked = False
+      frmMain.chkRelativePaths.Checked = False
       Environment.CurrentDirectory = sRoot
       frmMain.txtImagesFolder.Text = "cat\png"
       Dim bPressed As Boolean = False
