@@ -275,21 +275,20 @@ Public Class Form1
   ''' <summary>
   ''' Gets the relative path from one file or folder to another.
   ''' </summary>
-  ''' <param name="absPath">The fully qualified target path.</param>
-  ''' <param name="relTo">The source path the output should sometimes be
-  ''' relative to.</param>
+  ''' <param name="fromPath">The source path the output is relative to.</param>
+  ''' <param name="toPath">The fully qualified target path.</param>
   ''' <returns>The relative path.</returns>
   ''' <example>String s = GetRelativePath(@"C:\Absolute\Source", "C:\Absolute\Target");
   ''' Assert.AreEqual(s, @"..\Target");</example>
-  Public Function GetRelativePath(ByVal absPath As String, _
-                                  ByVal relTo As String) As String
+  Public Function GetRelativePath(ByVal fromPath As String, _
+                                  ByVal toPath As String) As String
 
     ' There are various options.
     ' 1. A fully qualified drive path, such as "C:\Files\".
     ' 2. A UNC server path such as "\\myserver\files\".
 
-    Dim sources As String() = absPath.Split("\"c, "/"c)
-    Dim targets As String() = relTo.Split("\"c, "/"c)
+    Dim sources As String() = fromPath.Split("\"c, "/"c)
+    Dim targets As String() = toPath.Split("\"c, "/"c)
 
     ' You have the option of comparing the drive letter or server portion
     ' case insensitively, here.
@@ -297,7 +296,7 @@ Public Class Form1
     ' path just the drive letter or server name
     Dim level As Integer
 
-    ' Segments are compared with "=", so case matters. Example: absPath "C:\Cat\html", relTo
+    ' Segments are compared with "=", so case matters. Example: fromPath "C:\Cat\html", toPath
     ' "C:\Cat\png\a.png" share "C:" and "Cat", so level is 1 and the result is "..\png\a.png".
     Dim maxLevel = IIf(sources.Length < targets.Length, sources.Length, targets.Length)
 
