@@ -213,12 +213,6 @@ Public Class Form1
       Dim sImagePath As String = Me.sImagesFolder & sImageName
       clsDwgThumbnail.DwgPreviewAsFile(Me.lvwDrawings.Items(i).Tag, sImagePath)
 
-      ' Relative paths are only worked out for relative links, as absolute ones may lie on another
-      ' drive, where GetRelativePath throws.
-      Dim sRelativeImagePath = If(Me.chkRelativePaths.Checked, GetRelativePath(HTMLPath, sImagePath), Nothing)
-
-      Dim sRelativeDrawingPath = If(Me.chkRelativePaths.Checked, GetRelativePath(HTMLPath, Me.lvwDrawings.Items(i).Tag), Nothing)
-
       ' iCount runs from 1 to columns and back to 1. A row opens when it is 1 and closes when it
       ' equals columns, so with 3 columns rows close after items 3, 6 and 9.
       If iCount = 1 Then sbHTML.Append("<tr>" & vbCrLf)
@@ -227,6 +221,10 @@ Public Class Form1
       ' Checked means links relative to the HTML folder; unchecked means absolute file:\\ links
       ' built from the full path in Tag.
       If Me.chkRelativePaths.Checked Then
+        ' Worked out here only, as absolute links may lie on another drive, where GetRelativePath
+        ' throws.
+        Dim sRelativeImagePath = GetRelativePath(HTMLPath, sImagePath)
+        Dim sRelativeDrawingPath = GetRelativePath(HTMLPath, Me.lvwDrawings.Items(i).Tag)
         sbHTML.Append("<tr>" & vbCrLf)
         sbHTML.Append("<td align=center valign=top colspan=2><a href=""" & sRelativeDrawingPath & """><img border=0 src=""" & sRelativeImagePath & """></td>" & vbCrLf)
         sbHTML.Append("</tr>" & vbCrLf)
